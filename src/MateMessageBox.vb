@@ -1,4 +1,6 @@
 Partial Public Class MateMessageBox
+    Private _proc As Action
+
     ''' <summary>
     ''' Async Sub cannot be awaited; control returns to the caller at the Await.
     ''' </summary>
@@ -8,5 +10,16 @@ Partial Public Class MateMessageBox
             Await Task.Run(_proc)
         End If
         d()
+    End Sub
+
+    '処理を預かり、待たずに表示する'
+    Private Sub c(proc As Action)
+        _proc = proc
+        MyBase.Show()
+    End Sub
+
+    '処理の終了後に閉じる'
+    Private Sub d()
+        Close()
     End Sub
 End Class

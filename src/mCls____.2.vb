@@ -62,8 +62,7 @@ Public Class mCls日付管理
             Exit Function
         End If
 
-        ' Order matters: sub年度取得 reads the months set by sub年月度取得, and sub通算年齢取得 picks up
-        ' mdtmStartDate as sub年月度取得 left it.
+        ' Order matters: sub年度取得 reads the months set by sub年月度取得.
         Call sub年月度取得()
         Call sub年度取得()
         Call sub通算年齢取得()
@@ -155,12 +154,9 @@ Public Class mCls日付管理
 
         Dim datStart As Date
 
-        ' Read before the dates are reset, so it holds the start date as sub年月度取得 left it,
-        ' possibly a month later because of the closing day.
-        datStart = mdtmStartDate
-
         mdtmStartDate = Format(mintStartDate, "0000/00/00")
         mdtmEndDate = Format(mintEndDate, "0000/00/00")
+        datStart = mdtmStartDate
 
         ' Inclusive count: 20240101 to 20240131 gives 31.
         mint通算日数 = DateDiff(DateInterval.Day, mdtmStartDate, mdtmEndDate) + 1
@@ -178,7 +174,7 @@ Public Class mCls日付管理
             mint年齢月 = mint通算月数 Mod 12
             datStart = datStart.AddYears(mint年齢年)
             datStart = datStart.AddMonths(mint年齢月)
-            mint年齢日 = DateDiff(DateInterval.Day, mdtmEndDate, datStart)
+            mint年齢日 = DateDiff(DateInterval.Day, datStart, mdtmEndDate)
         End If
 
 
@@ -234,9 +230,8 @@ Public Class mCls日付管理
         int日付 = Int(mintStartDate / 10000) * 10000 + 0101
         datBase = Format(int日付, "0000/00/00")
 
-        ' When January 1 falls later in the week than the week start, week 1 begins on the
-        ' preceding week-start day, which can be in December.
-        If Weekday(datBase) > mint週開始 Then
+        ' Week 1 begins on the week-start day on or before January 1, which can be in December.
+        If Weekday(datBase) <> mint週開始 Then
             For int日数 = 0 To -(7) Step -1
                 datTarget = datBase.AddDays(int日数)
                 intTargetWeek = Weekday(datTarget)
@@ -256,7 +251,7 @@ Public Class mCls日付管理
         int日付 = Int(mintEndDate / 10000) * 10000 + 0101
         datBase = Format(int日付, "0000/00/00")
 
-        If Weekday(datBase) > mint週開始 Then
+        If Weekday(datBase) <> mint週開始 Then
             For int日数 = 0 To -(7) Step -1
                 datTarget = datBase.AddDays(int日数)
                 intTargetWeek = Weekday(datTarget)
@@ -511,7 +506,7 @@ Public Class mCls日付管理
         If mint期首 = 1 Then
             mintEnd年月度 = (mintEnd年度 * 100) + 12
         Else
-            mintEnd年月度 = ((mintEnd年度 + 1) * 100) + mint期首
+            mintEnd年月度 = ((mintEnd年度 + 1) * 100) + mint期首 - 1
         End If
 
         Fnc年範囲取得 = True

@@ -1,0 +1,7 @@
+-- 棚卸 (Oracle と PostgreSQL の両方で通る型)
+CREATE TABLE TANRI (
+    KAISYA   NUMERIC(4) NOT NULL,
+    CD       NUMERIC(6) NOT NULL,
+    TAN_DATE NUMERIC(8) NOT NULL,
+    PRIMARY KEY (KAISYA, CD, TAN_DATE)
+);
