@@ -62,8 +62,9 @@ Public Class SqlCreator(Of T As Class)
 
         visitor.Visit(keySelecter)
 
-        ' Integer values are written unquoted, e.g. {1,2,3} gives "(ID IN (1,2,3))".
-        _whereStatement.Add("(" & visitor.Statement & " IN (" & String.Join(",", values) & "))")
+        ' Integer values are written unquoted, e.g. {1,2,3} gives "(ID IN (1,2,3))"; an empty list
+        ' gives "(ID IN (NULL))", which matches no row.
+        _whereStatement.Add("(" & visitor.Statement & " IN (" & If(values.Any(), String.Join(",", values), "NULL") & "))")
 
         Return Me
     End Function
@@ -81,7 +82,7 @@ Public Class SqlCreator(Of T As Class)
 
         visitor.Visit(keySelecter)
 
-        _whereStatement.Add("(" & visitor.Statement & " IN (" & String.Join(",", values) & "))")
+        _whereStatement.Add("(" & visitor.Statement & " IN (" & If(values.Any(), String.Join(",", values), "NULL") & "))")
 
         Return Me
     End Function

@@ -20,11 +20,13 @@ Friend Class SqlExpressionVisitor
     Protected Overrides Function VisitConstant(node As System.Linq.Expressions.ConstantExpression) As System.Linq.Expressions.Expression
 
         If node.Type Is GetType(String) Then
-            ' Strings are quoted with single quotes doubled; other types use ToString, which
-            ' follows the current culture for decimals and dates. A Nothing value throws here.
+            ' Strings are quoted with single quotes doubled; dates are written as TIMESTAMP literals and
+            ' other types independent of the culture. A Nothing value throws here.
             sb.Append("'" + node.Value.ToString().Replace("'", "''") + "'")
+        ElseIf node.Type Is GetType(Date) Then
+            sb.Append("TIMESTAMP '" + CDate(node.Value).ToString("yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture) + "'")
         Else
-            sb.Append(node.Value.ToString())
+            sb.Append(DirectCast(node.Value, IConvertible).ToString(Globalization.CultureInfo.InvariantCulture))
         End If
 
         Return MyBase.VisitConstant(node)
@@ -40,11 +42,11 @@ Friend Class SqlExpressionVisitor
     ''' <remarks>メンバー名が要素名なのをいいことにフィールドかプロパティと勝手に解釈.nstr,.dec,.lng,.int項目を識別。</remarks>
     Protected Overrides Function VisitMember(node As MemberExpression) As Expression
 
-        ' A member on the parameter is a column: every "int", "lng", "dec" and "str" in the name
-        ' is removed, e.g. intID gives ID.
+        ' A member on the parameter is a column: a leading "int", "lng", "dec" or "str" is removed
+        ' from the name, e.g. intID gives ID.
         If Not node.Expression Is Nothing AndAlso node.Expression.NodeType = System.Linq.Expressions.ExpressionType.Parameter Then
             'xxxx.int***等を想定
-            Dim typekey = node.Member.Name.Replace("int", String.Empty).Replace("lng", String.Empty).Replace("dec", String.Empty).Replace("str", String.Empty)
+            Dim typekey = RegularExpressions.Regex.Replace(node.Member.Name, "^(int|lng|dec|str)", String.Empty)
             sb.Append(typekey)
 
             ' The base call only visits the parameter, which appends nothing.
@@ -105,6 +107,8 @@ Friend Class SqlExpressionVisitor
 
                 Case ExpressionType.Equal
                     sb.Append(" = ")
+                Case ExpressionType.NotEqual
+                    sb.Append(" <> ")
                 Case ExpressionType.GreaterThan
                     sb.Append(" > ")
                 Case ExpressionType.GreaterThanOrEqual
@@ -117,12 +121,18 @@ Friend Class SqlExpressionVisitor
             Visit(exprRight)
 
         Else
+            ' An AND or OR operand is parenthesized, so that (a OR b) AND c keeps its meaning.
+            Dim logical = {ExpressionType.AndAlso, ExpressionType.And, ExpressionType.OrElse, ExpressionType.Or}
+            If logical.Contains(node.Left.NodeType) Then sb.Append("(")
             Visit(node.Left)
+            If logical.Contains(node.Left.NodeType) Then sb.Append(")")
 
             Select Case node.NodeType
 
                 Case ExpressionType.Equal
                     sb.Append(" = ")
+                Case ExpressionType.NotEqual
+                    sb.Append(" <> ")
                 Case ExpressionType.GreaterThan
                     sb.Append(" > ")
                 Case ExpressionType.GreaterThanOrEqual
@@ -136,7 +146,9 @@ Friend Class SqlExpressionVisitor
                 Case ExpressionType.OrElse, ExpressionType.Or
                     sb.Append(" OR ")
             End Select
+            If logical.Contains(node.Right.NodeType) Then sb.Append("(")
             Visit(node.Right)
+            If logical.Contains(node.Right.NodeType) Then sb.Append(")")
         End If
 
         ' Returning the node unchanged keeps the base visitor from traversing the children a

@@ -72,7 +72,10 @@ Public Class mClsＪＡＮ管理
 
         If fncＪＡＮ_Chk Then
             '商品コードの確定
-            If fncＪＡＮ_Chk Then
+            If mlngInJAN < lngNoCheck Then
+                'チェックなしのコードはそのまま
+                fncＪＡＮ_Chk_Add()
+            Else
                 '商品コード14桁の変換
                 mlngInJAN = Int(mlngInJAN / 10)
                 fncＪＡＮ_Chk_Add()

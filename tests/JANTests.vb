@@ -14,6 +14,11 @@ Public Class JANTests
             Assert.False(.fncＪＡＮ_Chk())
             .mlngInJAN = 0
             Assert.False(.fncＪＡＮ_Chk())
+            ' 桁数未満のコードはチェックなしでそのまま。
+            .mlngInJAN = 12345
+            Assert.True(.fncＪＡＮ_Chk())
+            Assert.Equal(12345, .mlngOutJAN)
+            Assert.Equal(12345, .mlngInJAN)
         End With
     End Sub
 
