@@ -20,8 +20,8 @@ Friend Class SqlExpressionVisitor
     Protected Overrides Function VisitConstant(node As System.Linq.Expressions.ConstantExpression) As System.Linq.Expressions.Expression
 
         If node.Type Is GetType(String) Then
-            ' Strings are quoted with single quotes doubled; dates are written as TIMESTAMP literals and
-            ' other types independent of the culture. A Nothing value throws here.
+            ' Strings are quoted with single quotes doubled; dates are written as TIMESTAMP literals
+            ' and other types independent of the culture. A Nothing value throws here.
             sb.Append("'" + node.Value.ToString().Replace("'", "''") + "'")
         ElseIf node.Type Is GetType(Date) Then
             sb.Append("TIMESTAMP '" + CDate(node.Value).ToString("yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture) + "'")
