@@ -5,21 +5,21 @@ Partial Public Class MateMessageBox
     ''' Async Sub cannot be awaited; control returns to the caller at the Await.
     ''' </summary>
     Public Overloads Async Sub Show(proc As Action)
-        c(proc)
+        BeginShow(proc)
         If Not _proc Is Nothing Then
             Await Task.Run(_proc)
         End If
-        d()
+        EndShow()
     End Sub
 
     '処理を預かり、待たずに表示する'
-    Private Sub c(proc As Action)
+    Private Sub BeginShow(proc As Action)
         _proc = proc
         MyBase.Show()
     End Sub
 
     '処理の終了後に閉じる'
-    Private Sub d()
+    Private Sub EndShow()
         Close()
     End Sub
 End Class
