@@ -16,7 +16,7 @@ Public Class mClsＪＡＮ管理
     ''' Weights for the 14 padded digit positions, alternating 3 and 1, so the check digit in
     ''' position 14 has weight 1.
     ''' </summary>
-    Private mstrJAN_Value As String = "31313131313131"
+    Private mstrJAN_Weight As String = "31313131313131"
     Private mintMOD_Value As Integer = 10
     Private mstrSOU_Value As String
     Private mstrUPC_E As String = My.Application.Info.DirectoryPath & "\" & "INI\UPC_E_CANCEL.TXT"
@@ -26,18 +26,11 @@ Public Class mClsＪＡＮ管理
     'JANチェック処理スルーの桁数
     Private Function GetNoCheck() As Long
 
-        Dim temp As String
-        Dim result As Long
-
         ' If the file can't be read or parsed, this falls back to 100000. Codes below the returned
         ' value skip check-digit validation.
         GetNoCheck = 100000
         Try
-            temp = My.Computer.FileSystem.ReadAllText(My.Application.Info.DirectoryPath & "\" & "INI\JanCheck_Keta.TXT")
-
-            result = CLng(temp)
-
-            GetNoCheck = result
+            GetNoCheck = CLng(My.Computer.FileSystem.ReadAllText(My.Application.Info.DirectoryPath & "\" & "INI\JanCheck_Keta.TXT"))
         Catch ex As Exception
             GetNoCheck = 100000
         End Try
@@ -160,15 +153,15 @@ Public Class mClsＪＡＮ管理
     '標準ＣＨＫ'
     Private Function fncStandard_Chk() As Boolean
         Dim i As Integer
-        Dim lngCALC_RESULT As Integer
+        Dim intCALC_RESULT As Integer
 
         For i = 1 To 14
             ' The largest possible sum is 14 × 9 × 3 = 378, so the Integer cannot overflow.
-            lngCALC_RESULT = lngCALC_RESULT + CInt(Mid(mstrSOU_Value, i, 1)) * CInt(Mid(mstrJAN_Value, i, 1))
+            intCALC_RESULT = intCALC_RESULT + CInt(Mid(mstrSOU_Value, i, 1)) * CInt(Mid(mstrJAN_Weight, i, 1))
         Next
 
         ' Valid when the weighted sum, check digit included, is a multiple of 10.
-        If lngCALC_RESULT Mod mintMOD_Value = 0 Then
+        If intCALC_RESULT Mod mintMOD_Value = 0 Then
             fncStandard_Chk = True
         Else
             fncStandard_Chk = False
@@ -216,18 +209,18 @@ Public Class mClsＪＡＮ管理
     '標準ＣＨＫ追加'
     Private Function fncStandard_Chk_add() As Boolean
         Dim i As Integer
-        Dim lngCALC_RESULT As Integer
-        Dim lngAnswer As Integer
+        Dim intCALC_RESULT As Integer
+        Dim intAnswer As Integer
 
         For i = 1 To 14
-            lngCALC_RESULT = lngCALC_RESULT + CInt(Mid(mstrSOU_Value, i, 1)) * CInt(Mid(mstrJAN_Value, i, 1))
+            intCALC_RESULT = intCALC_RESULT + CInt(Mid(mstrSOU_Value, i, 1)) * CInt(Mid(mstrJAN_Weight, i, 1))
         Next
 
         ' The outer Mod turns 10 into 0: a sum of 37 gives 3 and a sum of 40 gives 0. Position 14
         ' of mstrSOU_Value is 0 here, so it adds nothing to the sum.
-        lngAnswer = (mintMOD_Value - lngCALC_RESULT Mod mintMOD_Value) Mod mintMOD_Value
+        intAnswer = (mintMOD_Value - intCALC_RESULT Mod mintMOD_Value) Mod mintMOD_Value
         'ANSWER'
-        mlngOutJAN = (mlngInJAN * 10) + lngAnswer
+        mlngOutJAN = (mlngInJAN * 10) + intAnswer
 
         ' Always returns True; no range or digit check is done here.
         fncStandard_Chk_add = True
@@ -242,18 +235,18 @@ Public Class mClsＪＡＮ管理
 
     '0204ラベル処理'
     Private Function Fnc0204Label_Syori() As Boolean
-        Dim lngア As Integer
-        Dim lngイ As Long
+        Dim int先頭２桁 As Integer
+        Dim lng下５桁除去 As Long
 
         Fnc0204Label_Syori = True
         ' Without its check digit a 13-digit code has 12 digits, so this yields the leading two.
         ' Example: 21234567890 gives 2 for a code starting "02".
-        lngア = Int(mlngInJAN / 10 ^ 10)
+        int先頭２桁 = Int(mlngInJAN / 10 ^ 10)
         ' Zeroes the lowest five digits: 21234567890 becomes 21234500000. The label branches
         ' replace mlngInJAN with this value and compute the check digit for it.
-        lngイ = Int(mlngInJAN / 10 ^ 5) * (10 ^ 5)
+        lng下５桁除去 = Int(mlngInJAN / 10 ^ 5) * (10 ^ 5)
 
-        Select Case lngア
+        Select Case int先頭２桁
             Case 2
                 ' A label type other than 0, 1 or 2 matches no case. The function then returns
                 ' True and leaves mlngOutJAN unchanged.
@@ -263,13 +256,13 @@ Public Class mClsＪＡＮ管理
                         Fnc0204Label_Syori = fncStandard_Chk_add()
                         mbln0204Label = False
                     Case 1    '数量ラベル'
-                        mstrSOU_Value = Format(lngイ * 10, "00000000000000")
-                        mlngInJAN = lngイ
+                        mstrSOU_Value = Format(lng下５桁除去 * 10, "00000000000000")
+                        mlngInJAN = lng下５桁除去
                         Fnc0204Label_Syori = fncStandard_Chk_add()
                         mbln0204Label = True
                     Case 2    'OMNE重量ラベル'
-                        mstrSOU_Value = Format(lngイ * 10, "00000000000000")
-                        mlngInJAN = lngイ
+                        mstrSOU_Value = Format(lng下５桁除去 * 10, "00000000000000")
+                        mlngInJAN = lng下５桁除去
                         Fnc0204Label_Syori = fncStandard_Chk_add()
                         mbln0204Label = True
                 End Select
@@ -280,13 +273,13 @@ Public Class mClsＪＡＮ管理
                         Fnc0204Label_Syori = fncStandard_Chk_add()
                         mbln0204Label = False
                     Case 1    '数量ラベル'
-                        mstrSOU_Value = Format(lngイ * 10, "00000000000000")
-                        mlngInJAN = lngイ
+                        mstrSOU_Value = Format(lng下５桁除去 * 10, "00000000000000")
+                        mlngInJAN = lng下５桁除去
                         Fnc0204Label_Syori = fncStandard_Chk_add()
                         mbln0204Label = True
                     Case 2    'OMNE重量ラベル'
-                        mstrSOU_Value = Format(lngイ * 10, "00000000000000")
-                        mlngInJAN = lngイ
+                        mstrSOU_Value = Format(lng下５桁除去 * 10, "00000000000000")
+                        mlngInJAN = lng下５桁除去
                         Fnc0204Label_Syori = fncStandard_Chk_add()
                         mbln0204Label = True
                 End Select
@@ -342,15 +335,15 @@ Public Class mClsＪＡＮ管理
     'ラベル鑑札サフィックスチェック処理
     Private Function FncLabel_CD_Chk() As Boolean
 
-        Dim lngLabel_CD As Integer
+        Dim intLabel_CD As Integer
 
         FncLabel_CD_Chk = True
 
         'JANラベル鑑札サフィックスの作成
-        lngLabel_CD = Int(mlngInJAN / 10 ^ 11)
+        intLabel_CD = Int(mlngInJAN / 10 ^ 11)
 
         'ラベルチェック
-        If lngLabel_CD <> mintKYAKU_Label_CD Then
+        If intLabel_CD <> mintKYAKU_Label_CD Then
             FncLabel_CD_Chk = False
         End If
 
