@@ -43,7 +43,6 @@ Public Class mCls棚卸日取得
 
     Public gDBTable As New DataTable
     Public mcnnMate As New OracleConnection
-    Private mcmdMate As New OracleCommand
 
     Public mintInKaisyaCd As Integer
     Public mintInCd As Integer
@@ -57,6 +56,7 @@ Public Class mCls棚卸日取得
     ''' </summary>
     Public Function fnc棚卸日取得() As Boolean
 
+        fnc棚卸日取得 = False
         gstrAPL_PATH = System.Windows.Forms.Application.StartupPath
 
         mobjCommDB.mstrPATH = gstrAPL_PATH
@@ -119,7 +119,6 @@ Public Class mCls棚卸日取得
         gobjTanri.mintKAISYA = mintInKaisyaCd
         gobjTanri.mintCD = mintInCd
         gobjTanri.mintTAN_DATE = mintInTan_Date
-        gobjTanri.fncTANRI_棚卸日取得()
 
         blnOK = gobjTanri.fncTANRI_棚卸日取得
 
@@ -140,8 +139,6 @@ Public Class mCls棚卸日取得
         mobjCommDB.mcnnMate.Close()
 
         fnc棚卸日取得 = blnOK
-
-        Exit Function
     End Function
 
 End Class

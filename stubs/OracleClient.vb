@@ -36,9 +36,6 @@ Namespace Oracle.DataAccess.Client
         Private mcmdNpgsql As New NpgsqlCommand
         Public ReadOnly Parameters As New OracleParameterCollection(mcmdNpgsql)
 
-        Public Sub New()
-        End Sub
-
         Public Sub New(strSQL As String, cnn As OracleConnection)
             mcmdNpgsql.CommandText = strSQL
             mcmdNpgsql.Connection = cnn.mcnnNpgsql
