@@ -451,9 +451,6 @@ Public Class mCls日付管理
             End If
         Next
 
-        Exit Sub
-
-
     End Sub
 
     Private Sub sub２半日付取得()
@@ -490,9 +487,6 @@ Public Class mCls日付管理
                 Exit For
             End If
         Next
-
-        Exit Sub
-
 
     End Sub
 

@@ -40,7 +40,7 @@ Public Class mcls和暦西暦
         Dim dataSplit() As String
 
         For i = 1 To mintMax
-            dataSplit = Split((WarekiSeireki(i)), ",")
+            dataSplit = Split(WarekiSeireki(i), ",")
             mGenData(i).strGengo = dataSplit(0)
             mGenData(i).str元号 = dataSplit(1)
             mGenData(i).intYYYYMMDD = CInt(dataSplit(2))

@@ -9,7 +9,7 @@ Public Class mcls歩積み
     Public mintInHandanKeta As Integer = 0
     Public mdecBUDUMIOutData As Decimal   '１()
     Public mdecBUDUMIInData As Decimal    '１()
-    Private mobj4Out5In As New cls共通.mcls4Out5in
+    Private mobj4Out5In As New mcls4Out5in
     ''' <summary>
     ''' Example: Out 1000 at 10 gives a markup of 100 and In 1100.
     ''' </summary>
